@@ -38,38 +38,33 @@ Public Class TaskActions
                 Dim dailyTrigger As IDailyTrigger
                 ' Trigger type codes: 1 time, 2 daily, 3 weekly, 4 monthly, 8 boot, 9 logon.
                 dailyTrigger = TaskDefinition.Triggers.Create(2)
-                dailyTrigger.StartBoundary = BasicTaskVarialbles.TriggerProperties._StartTime
+                dailyTrigger.StartBoundary = TriggerProperties._StartTime
                 ' An interval of 1 runs every day and 2 runs every other day.
-                dailyTrigger.DaysInterval = BasicTaskVarialbles.TriggerProperties._Reoccuerance
+                dailyTrigger.DaysInterval = TriggerProperties._Reoccuerance
 
             Case Constants.triggers._Weekly.ToString
                 Dim wklyTrigger As IWeeklyTrigger
                 wklyTrigger = TaskDefinition.Triggers.Create(3)
-                wklyTrigger.StartBoundary = BasicTaskVarialbles.TriggerProperties._StartTime
+                wklyTrigger.StartBoundary = TriggerProperties._StartTime
                 ' Days are bit flags starting at Sunday = 1, so Monday plus Wednesday is 2 + 8 =
                 ' 10.
-                wklyTrigger.DaysOfWeek = BasicTaskVarialbles.TriggerProperties._DaysOfWeek
-                wklyTrigger.WeeksInterval = BasicTaskVarialbles.TriggerProperties._Reoccuerance
+                wklyTrigger.DaysOfWeek = TriggerProperties._DaysOfWeek
+                wklyTrigger.WeeksInterval = TriggerProperties._Reoccuerance
 
             Case Constants.triggers._Monthly.ToString
                 Dim MonthTrigger As IMonthlyTrigger
                 MonthTrigger = TaskDefinition.Triggers.Create(4)
-                MonthTrigger.StartBoundary = BasicTaskVarialbles.TriggerProperties._StartTime
-                MonthTrigger.DaysOfMonth = BasicTaskVarialbles.TriggerProperties._DaysOfMonth
+                MonthTrigger.StartBoundary = TriggerProperties._StartTime
+                MonthTrigger.DaysOfMonth = TriggerProperties._DaysOfMonth
                 ' Months are bit flags starting at January = 1. In DaysOfMonth, bit 0 stands for
                 ' day 1.
-                MonthTrigger.MonthsOfYear = BasicTaskVarialbles.TriggerProperties._Months
+                MonthTrigger.MonthsOfYear = TriggerProperties._Months
 
 
             Case Constants.triggers._OneTime.ToString
                 Dim onetime As ITimeTrigger
                 onetime = TaskDefinition.Triggers.Create(1)
-                ' This gives an ISO 8601 value such as "T14:05:09.1234567" after today's date.
-                ' TimeOfDay keeps the fractional seconds.
-                Dim runAt As String = DateTime.Today.ToString("yyyy-MM-dd") & _
-                                      "T" & CStr(Now.TimeOfDay.ToString)
-
-                onetime.StartBoundary = runAt
+                onetime.StartBoundary = TriggerProperties._StartTime
 
             Case Constants.triggers._WhenTheComputerStarts.ToString
                 Dim boot As IBootTrigger
@@ -88,7 +83,7 @@ Public Class TaskActions
                 LogingOn.StartBoundary = runAtlogingOn
         End Select
         'register the task
-        TaskFolder.RegisterTaskDefinition(BasicTaskVarialbles.TaskName, TaskDefinition, _
+        TaskFolder.RegisterTaskDefinition(TaskName, TaskDefinition, _
                                  _TASK_CREATION.TASK_CREATE_OR_UPDATE, My.User.Name, vbNullString, _
                                  _TASK_LOGON_TYPE.TASK_LOGON_NONE)
     End Sub
@@ -100,13 +95,18 @@ Public Class TaskActions
         service.Connect()
         Dim TaskFolder As ITaskFolder = service.GetFolder("\")
         Dim TaskDefinition As ITaskDefinition = TaskFolder.GetTask(TaskName).Definition
+        ' Type codes in the order of Constants.OTriggers.
+        Dim Codes() As Integer = {2, 3, 4, 1, 8, 9}
         Dim i As Integer
-        For i = 0 To TaskDefinition.Triggers.Count - 1
-
+        For i = 1 To TaskDefinition.Triggers.Count
+            If TaskDefinition.Triggers(i).Type = Codes(Trigger.MyType) Then
+                TaskDefinition.Triggers.Remove(i)
+                Exit For
+            End If
         Next
-
-        TaskDefinition.Triggers.Remove(0)
-
+        TaskFolder.RegisterTaskDefinition(TaskName, TaskDefinition, _
+                                 _TASK_CREATION.TASK_CREATE_OR_UPDATE, My.User.Name, vbNullString, _
+                                 _TASK_LOGON_TYPE.TASK_LOGON_NONE)
     End Sub
 
     'Editing a trigger
@@ -122,31 +122,28 @@ Public Class TaskActions
             Case Constants.triggers._Daily.ToString
                 Dim dailyTrigger As IDailyTrigger
                 dailyTrigger = TaskDefinition.Triggers.Create(2)
-                dailyTrigger.StartBoundary = BasicTaskVarialbles.TriggerProperties._StartTime
-                dailyTrigger.DaysInterval = BasicTaskVarialbles.TriggerProperties._Reoccuerance
+                dailyTrigger.StartBoundary = TriggerProperties._StartTime
+                dailyTrigger.DaysInterval = TriggerProperties._Reoccuerance
 
             Case Constants.triggers._Weekly.ToString
                 Dim wklyTrigger As IWeeklyTrigger
                 wklyTrigger = TaskDefinition.Triggers.Create(3)
-                wklyTrigger.StartBoundary = BasicTaskVarialbles.TriggerProperties._StartTime
-                wklyTrigger.DaysOfWeek = BasicTaskVarialbles.TriggerProperties._DaysOfWeek
-                wklyTrigger.WeeksInterval = BasicTaskVarialbles.TriggerProperties._Reoccuerance
+                wklyTrigger.StartBoundary = TriggerProperties._StartTime
+                wklyTrigger.DaysOfWeek = TriggerProperties._DaysOfWeek
+                wklyTrigger.WeeksInterval = TriggerProperties._Reoccuerance
 
             Case Constants.triggers._Monthly.ToString
                 Dim MonthTrigger As IMonthlyTrigger
                 MonthTrigger = TaskDefinition.Triggers.Create(4)
-                MonthTrigger.StartBoundary = BasicTaskVarialbles.TriggerProperties._StartTime
-                MonthTrigger.DaysOfMonth = BasicTaskVarialbles.TriggerProperties._DaysOfMonth
-                MonthTrigger.MonthsOfYear = BasicTaskVarialbles.TriggerProperties._Months
+                MonthTrigger.StartBoundary = TriggerProperties._StartTime
+                MonthTrigger.DaysOfMonth = TriggerProperties._DaysOfMonth
+                MonthTrigger.MonthsOfYear = TriggerProperties._Months
 
 
             Case Constants.triggers._OneTime.ToString
                 Dim onetime As ITimeTrigger
                 onetime = TaskDefinition.Triggers.Create(1)
-                Dim runAt As String = DateTime.Today.ToString("yyyy-MM-dd") & _
-                                      "T" & CStr(Now.TimeOfDay.ToString)
-
-                onetime.StartBoundary = runAt
+                onetime.StartBoundary = TriggerProperties._StartTime
 
             Case Constants.triggers._WhenTheComputerStarts.ToString
                 Dim boot As IBootTrigger
@@ -163,7 +160,7 @@ Public Class TaskActions
                 LogingOn.StartBoundary = runAtlogingOn
         End Select
         'register the task
-        TaskFolder.RegisterTaskDefinition(BasicTaskVarialbles.TaskName, TaskDefinition, _
+        TaskFolder.RegisterTaskDefinition(TaskName, TaskDefinition, _
                                  _TASK_CREATION.TASK_CREATE_OR_UPDATE, My.User.Name, vbNullString, _
                                  _TASK_LOGON_TYPE.TASK_LOGON_NONE)
     End Sub
@@ -175,10 +172,12 @@ Public Class TaskActions
         Dim TaskFolder As ITaskFolder = service.GetFolder("\")
         Dim TaskDefinition As ITaskDefinition = TaskFolder.GetTask(TaskName).Definition
         Dim i As Integer
-        For i = 0 To TaskDefinition.Triggers.Count - 1
+        For i = TaskDefinition.Triggers.Count To 1 Step -1
             TaskDefinition.Triggers.Remove(i)
         Next
-
+        TaskFolder.RegisterTaskDefinition(TaskName, TaskDefinition, _
+                                 _TASK_CREATION.TASK_CREATE_OR_UPDATE, My.User.Name, vbNullString, _
+                                 _TASK_LOGON_TYPE.TASK_LOGON_NONE)
     End Sub
 #End Region
 
