@@ -210,17 +210,16 @@ Public NotInheritable Class Constants
         End Function
         Public Overrides Function ConvertFrom(context As ITypeDescriptorContext, culture As CultureInfo, value As Object) As Object
             If TypeOf value Is String Then
-                ' The string is converted as a number, which matches ToString: "2" gives Monthly.
-                ' A name such as "Monthly" cannot be converted this way.
-                Return New Trigger(CType(DirectCast(value, String), OTriggers))
+                ' The string is read as a member name, so "Monthly" gives Monthly.
+                Return New Trigger([Enum].Parse(GetType(OTriggers), DirectCast(value, String)))
             End If
             Throw New ArgumentException("'value' must be of type 'String'.")
         End Function
         Public Overrides Function CanConvertTo(context As ITypeDescriptorContext, destinationType As Type) As Boolean
-            Return destinationType Is GetType(Trigger)
+            Return destinationType Is GetType(String)
         End Function
         Public Overrides Function ConvertTo(context As ITypeDescriptorContext, culture As CultureInfo, value As Object, destinationType As Type) As Object
-            Return DirectCast(value, Trigger).MyType
+            Return DirectCast(value, Trigger).MyType.ToString
         End Function
 
         Public Overrides Function GetStandardValuesSupported(context As ITypeDescriptorContext) As Boolean
@@ -307,16 +306,16 @@ Public NotInheritable Class Constants
         End Function
         Public Overrides Function ConvertFrom(context As ITypeDescriptorContext, culture As CultureInfo, value As Object) As Object
             If TypeOf value Is String Then
-                ' The string is converted as a number, so "0" gives Startprogram.
-                Return New Action(CType(DirectCast(value, String), OAction))
+                ' The string is read as a member name, so "Startprogram" gives Startprogram.
+                Return New Action([Enum].Parse(GetType(OAction), DirectCast(value, String)))
             End If
             Throw New ArgumentException("'value' must be of type 'String'.")
         End Function
         Public Overrides Function CanConvertTo(context As ITypeDescriptorContext, destinationType As Type) As Boolean
-            Return destinationType Is GetType(Action)
+            Return destinationType Is GetType(String)
         End Function
         Public Overrides Function ConvertTo(context As ITypeDescriptorContext, culture As CultureInfo, value As Object, destinationType As Type) As Object
-            Return DirectCast(value, Action).MyType
+            Return DirectCast(value, Action).MyType.ToString
         End Function
 
         Public Overrides Function GetStandardValuesSupported(context As ITypeDescriptorContext) As Boolean
