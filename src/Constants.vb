@@ -68,7 +68,7 @@ Public NotInheritable Class Constants
         Friend Property _Reoccuerance As Integer
         Friend Property _DaysOfWeek As Short
         Friend Property _Months As Short
-        Friend Property _DaysOfMonth As Short
+        Friend Property _DaysOfMonth As Integer
 
         ''' <summary>
         ''' Only the date of StartDate and only the time of StartTime are used. For example,
@@ -99,7 +99,7 @@ Public NotInheritable Class Constants
         ''' months and DaysOfMonths are stored exactly as passed, with no range check.
         ''' </summary>
         Public Sub Monthly(ByVal StartDate As Date, StartTime As Date, SyncTimeZone As Boolean,
-                         Reoccurance As Integer, months As Short, DaysOfMonths As Short)
+                         Reoccurance As Integer, months As Short, DaysOfMonths As Integer)
             Dim a As String = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
             _StartTime = a
             _SyncTimeZone = SyncTimeZone

@@ -42,7 +42,8 @@ Public Class TaskActionsTests
         TaskActions.AddTriger("Add", Constants.triggers.Daily, props)
         props.Weekly(New Date(2027, 1, 3), At, False, 3, 10)
         TaskActions.AddTriger("Add", Constants.triggers.Weekly, props)
-        props.Monthly(New Date(2027, 1, 4), At, False, 1, 5, 9)
+        ' Days 1, 4 and 20: days past the 16th take bits beyond a Short.
+        props.Monthly(New Date(2027, 1, 4), At, False, 1, 5, &H80009)
         TaskActions.AddTriger("Add", Constants.triggers.Monthly, props)
         props.OneTime(New Date(2027, 1, 5), At)
         TaskActions.AddTriger("Add", Constants.triggers.OneTime, props)
@@ -59,7 +60,7 @@ Public Class TaskActionsTests
         Dim monthly As IMonthlyTrigger = list(3)
         Assert.Equal("2027-01-04T14:30:00", monthly.StartBoundary)
         Assert.Equal(5S, monthly.MonthsOfYear)
-        Assert.Equal(9, monthly.DaysOfMonth)
+        Assert.Equal(&H80009, monthly.DaysOfMonth)
         Dim once As ITimeTrigger = list(4)
         Assert.Equal("2027-01-05T14:30:00", once.StartBoundary)
     End Sub
