@@ -76,8 +76,7 @@ Public NotInheritable Class Constants
         ''' </summary>
         Public Sub Daily(ByVal StartDate As Date, StartTime As Date, SyncTimeZone As Boolean,
                          Reoccurance As Integer)
-            Dim a As String = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
-            _StartTime = a
+            _StartTime = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
             _SyncTimeZone = SyncTimeZone
             _Reoccuerance = Reoccurance
 
@@ -88,8 +87,7 @@ Public NotInheritable Class Constants
         ''' </summary>
         Public Sub Weekly(ByVal StartDate As Date, StartTime As Date, SyncTimeZone As Boolean,
                           Reoccurance As Integer, DaysOfWeek As Short)
-            Dim a As String = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
-            _StartTime = a
+            _StartTime = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
             _SyncTimeZone = SyncTimeZone
             _Reoccuerance = Reoccurance
             _DaysOfWeek = DaysOfWeek
@@ -100,8 +98,7 @@ Public NotInheritable Class Constants
         ''' </summary>
         Public Sub Monthly(ByVal StartDate As Date, StartTime As Date, SyncTimeZone As Boolean,
                          Reoccurance As Integer, months As Short, DaysOfMonths As Integer)
-            Dim a As String = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
-            _StartTime = a
+            _StartTime = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
             _SyncTimeZone = SyncTimeZone
             _Reoccuerance = Reoccurance
             _Months = months
@@ -112,8 +109,7 @@ Public NotInheritable Class Constants
         ''' instance already held.
         ''' </summary>
         Public Sub OneTime(ByVal StartDate As Date, StartTime As Date)
-            Dim a As String = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
-            _StartTime = a
+            _StartTime = StartDate.ToString("yyyy-MM-dd") & "T" & StartTime.TimeOfDay.ToString
         End Sub
 
         ''' <summary>
@@ -236,7 +232,7 @@ Public NotInheritable Class Constants
                 ' are handed out on every call.
                 value.Add(CType(i.GetValue(GetType(triggers), Nothing), Trigger))
             Next
-            Return New StandardValuesCollection(CType(value, ICollection))
+            Return New StandardValuesCollection(value)
         End Function
     End Class
 #End Region
@@ -328,7 +324,7 @@ Public NotInheritable Class Constants
             For Each i In info
                 value.Add(CType(i.GetValue(GetType(Actions), Nothing), Action))
             Next
-            Return New StandardValuesCollection(CType(value, ICollection))
+            Return New StandardValuesCollection(value)
         End Function
     End Class
 
