@@ -72,14 +72,14 @@ Public Class TaskActions
                 ' becomes active, here from now on.
                 boot = TaskDefinition.Triggers.Create(8)
                 Dim runAtbooting As String = DateTime.Today.ToString("yyyy-MM-dd") & _
-                         "T" & CStr(Now.TimeOfDay.ToString)
+                         "T" & Now.TimeOfDay.ToString
                 boot.StartBoundary = runAtbooting
 
             Case Constants.triggers._WhenIloggedOn.ToString
                 Dim LogingOn As ILogonTrigger
                 LogingOn = TaskDefinition.Triggers.Create(9)
                 Dim runAtlogingOn As String = DateTime.Today.ToString("yyyy-MM-dd") & _
-            "T" & CStr(Now.TimeOfDay.ToString)
+            "T" & Now.TimeOfDay.ToString
                 LogingOn.StartBoundary = runAtlogingOn
         End Select
         'register the task
@@ -149,14 +149,14 @@ Public Class TaskActions
                 Dim boot As IBootTrigger
                 boot = TaskDefinition.Triggers.Create(8)
                 Dim runAtbooting As String = DateTime.Today.ToString("yyyy-MM-dd") & _
-                         "T" & CStr(Now.TimeOfDay.ToString)
+                         "T" & Now.TimeOfDay.ToString
                 boot.StartBoundary = runAtbooting
 
             Case Constants.triggers._WhenIloggedOn.ToString
                 Dim LogingOn As ILogonTrigger
                 LogingOn = TaskDefinition.Triggers.Create(9)
                 Dim runAtlogingOn As String = DateTime.Today.ToString("yyyy-MM-dd") & _
-            "T" & CStr(Now.TimeOfDay.ToString)
+            "T" & Now.TimeOfDay.ToString
                 LogingOn.StartBoundary = runAtlogingOn
         End Select
         'register the task
@@ -190,17 +190,17 @@ Public Class TaskActions
         Dim service As ITaskService = New TaskSchedulerClass
         service.Connect()
         Dim TaskFolder As ITaskFolder = service.GetFolder("\")
-        Dim x As ArrayList = New ArrayList
+        Dim taskNames As ArrayList = New ArrayList
         ' The task collection is indexed from 1, so the loop runs 1 to Count. Flag 0 leaves hidden
         ' tasks out.
         For I As Integer = 1 To TaskFolder.GetTasks(0).Count
 
             ' Paths of root-folder tasks start with a backslash, which is stripped, so "\Backup"
             ' becomes "Backup".
-            x.Add(TaskFolder.GetTasks(0)(I).Path.ToString.Remove(0, 1))
+            taskNames.Add(TaskFolder.GetTasks(0)(I).Path.Remove(0, 1))
 
         Next I
-        Return x.ToArray
+        Return taskNames.ToArray
     End Function
 
 
